@@ -34,4 +34,15 @@ Namespace My
             End Get
         End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.Bev_Konverter.My.MySettings
+            Get
+                Return Global.Bev_Konverter.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
