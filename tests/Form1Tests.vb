@@ -3,6 +3,7 @@ Public Class Form1Tests
 
 #Region "Variablen"
     Dim sOrdner As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "bev-" & Guid.NewGuid.ToString("N"))
+    Dim sZiel As String = System.IO.Path.Combine(sOrdner, "ziel.txt")
     Dim sLog As String = System.IO.Path.Combine(Windows.Forms.Application.StartupPath, "BevKonverter.log")
 #End Region
 
@@ -99,7 +100,6 @@ Public Class Form1Tests
     <Fact>
     Public Sub Quelle_und_Ziel_waehlen()
         Dim sQuelle As String = Datei("quelle.txt", Quelle("1", "01"))
-        Dim sZiel As String = System.IO.Path.Combine(sOrdner, "ziel.txt")
         Using f As Form1 = Formular()
             Waehlen(f, sQuelle, sZiel)
             Assert.Equal(sQuelle, f.fldImp.Text)
@@ -109,7 +109,6 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Konvertieren()
-        Dim sZiel As String = System.IO.Path.Combine(sOrdner, "ziel.txt")
         Using f As Form1 = Formular()
             Waehlen(f, Datei("quelle.txt", Quelle("7", "04"), Quelle("9", "01"), Quelle("5", "55")), sZiel)
             Klick(f, f.btnExport)
@@ -122,7 +121,6 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Fehlerhafte_Zeile_wird_protokolliert()
-        Dim sZiel As String = System.IO.Path.Combine(sOrdner, "ziel.txt")
         Dim iVorher As Integer = LogZeilen.Length
         Using f As Form1 = Formular()
             Waehlen(f, Datei("quelle.txt", Quelle("1", "01"), Quelle("1", "01").Substring(1)), sZiel)
@@ -137,7 +135,6 @@ Public Class Form1Tests
 #Region "Regeln"
     <Fact>
     Public Sub Abbrueche_vor_dem_Schreiben()
-        Dim sZiel As String = System.IO.Path.Combine(sOrdner, "ziel.txt")
         Dim iVorher As Integer = LogZeilen.Length
 
         'nur die Quelle gewählt
@@ -169,7 +166,7 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub Vorhandenes_Ziel_wird_ersetzt_und_Schreibfehler_protokolliert()
-        Dim sZiel As String = Datei("ziel.txt", "ALT", "ALT")
+        Datei("ziel.txt", "ALT", "ALT")
         Using f As Form1 = Formular()
             ' 805 steht mehrfach in GetNutzung: der erste Case gilt. Eine Nutzungsart außerhalb
             ' von 1 bis 8 wird zum Leerzeichen.
