@@ -282,8 +282,6 @@ Public Class Form1
                 Return "30"
             Case "101"      'Wohnung (auch Praxis, Kanzlei, Büro)
                 Return "37"
-            Case "903"      'Personalwohnungen
-                Return "38"
             Case "401"      'Sonstige genutzte Raumeinheit
                 Return "39"
             Case "601"      'Unterkunftsraum (auch Betten und Matratzenlager)

@@ -110,12 +110,12 @@ Public Class Form1Tests
     <Fact>
     Public Sub Konvertieren()
         Using f As Form1 = Formular()
-            Waehlen(f, Datei("quelle.txt", Quelle("7", "04"), Quelle("9", "01"), Quelle("5", "55")), sZiel)
+            Waehlen(f, Datei("quelle.txt", Quelle("7", "04"), Quelle("9", "01"), Quelle("9", "03"), Quelle("5", "55")), sZiel)
             Klick(f, f.btnExport)
-            Assert.Equal("Zeile 3/3", f.fldProg.Text)
+            Assert.Equal("Zeile 4/4", f.fldProg.Text)
         End Using
-        ' 901 setzt die Nutzungsart auf 4; geschrieben wird dann das Zeichen der Quelle.
-        Assert.Equal(Ziel("8", "18") & vbCrLf & Ziel("9", "438") & vbCrLf & Ziel("6", "39"), _
+        ' 901 und 903 setzen die Nutzungsart auf 4 bzw. 7; geschrieben wird dann das Zeichen der Quelle.
+        Assert.Equal(Ziel("8", "18") & vbCrLf & Ziel("9", "438") & vbCrLf & Ziel("9", "738") & vbCrLf & Ziel("6", "39"), _
                      System.IO.File.ReadAllText(sZiel))
     End Sub
 
