@@ -31,7 +31,10 @@ Public Class Form1
 
     Private Sub btnExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExport.Click
         'Konvertierung nach Export 1
+        'Start bleibt gesperrt, bis Export fertig ist: DoEvents nähme sonst einen zweiten Klick an
+        btnExport.Enabled = False
         Export()
+        btnExport.Enabled = True
     End Sub
 #End Region
 

@@ -111,8 +111,16 @@ Public Class Form1Tests
     Public Sub Konvertieren()
         Using f As Form1 = Formular()
             Waehlen(f, Datei("quelle.txt", Quelle("7", "04"), Quelle("9", "01"), Quelle("9", "03"), Quelle("5", "55")), sZiel)
+            'ein zweiter Klick auf Start während der Konvertierung bleibt ohne Wirkung
+            Dim bZweiter As Boolean = False
+            AddHandler f.fldProg.TextChanged, Sub()
+                                                  If bZweiter Then Exit Sub
+                                                  bZweiter = True
+                                                  f.BeginInvoke(New MethodInvoker(AddressOf f.btnExport.PerformClick))
+                                              End Sub
             Klick(f, f.btnExport)
             Assert.Equal("Zeile 4/4", f.fldProg.Text)
+            Assert.True(f.btnExport.Enabled)
         End Using
         ' 901 und 903 setzen die Nutzungsart auf 4 bzw. 7; geschrieben wird dann das Zeichen der Quelle.
         Assert.Equal(Ziel("8", "18") & vbCrLf & Ziel("9", "438") & vbCrLf & Ziel("9", "738") & vbCrLf & Ziel("6", "39"), _
