@@ -86,7 +86,7 @@ Public Class Form1
                     MsgBox("Zeile Nr." & iZeile & " enthällt keine 72 Zeichen" & vbCrLf & _
                             "Konvertierung abgebrochen!", _
                             MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "BEV Konvertierung")
-                    clGlobal.Log("[Export 1] Datei: " & sExp & " Zeile Nr." & iZeile & " enthällt keine 72 Zeichen" & vbCrLf & _
+                    clGlobal.Log("[Export 1] Datei: " & sImp & " Zeile Nr." & iZeile & " enthällt keine 72 Zeichen" & vbCrLf & _
                              "Konvertierung abgebrochen!", False)
 
                     If System.IO.File.Exists(sExp) Then System.IO.File.Delete(sExp)
