@@ -21,7 +21,6 @@ Public Class Form1
 
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         If SaveFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim sEndung As String = ""
             If Not IsNothing(SaveFileDialog1.FileName) AndAlso Not SaveFileDialog1.FileName = "" Then
                 sExp = SaveFileDialog1.FileName
                 fldExp.Text = sExp
@@ -129,7 +128,6 @@ Public Class Form1
 
     Private Function Satzumwandlung(ByVal Zeile As String, ByVal Zeilennummer As Integer) As String
         Dim Returnwert As String = Nothing
-        Dim bFalse As Boolean = False
         Try
             Returnwert = ""
 
