@@ -268,11 +268,11 @@ Public Class Form1
     End Sub
 
     Private Function GetNutzung(ByRef Benutzung As String, ByRef Nutzung As String) As String
-        Dim Return4stellig As String = Benutzung.ToUpper & Nutzung.ToUpper
+        Dim Schluessel As String = Benutzung.ToUpper & Nutzung.ToUpper
 
         ' The key is the SA character followed by the two INN characters. Select Case takes the
         ' first matching Case, so for a repeated key only the earliest Return applies.
-        Select Case Return4stellig
+        Select Case Schluessel
             Case "704"      'Zimmer
                 Return "18"
             Case "805"      'Ferienzimmer
